@@ -266,7 +266,7 @@ Partial Class admin_passwords_bulkpermissions
             If ViewPasswordsAccessListBox.Items(i).Selected Then
                 If ViewPasswordsAccessListBox.SelectedItem.Attributes("SiteID") = Sites.SelectedValue Then
                     ' the correct UI logic is to place the Item back in the correct listbox
-                    SearchResultsListBox.Items.Add(ViewPasswordsAccessListBox.SelectedItem)
+                    AvailablePasswordLists.Items.Add(ViewPasswordsAccessListBox.SelectedItem)
                 Else
                     ' if the item is from a different SiteID, then it's different than which is selected in the dropdown
                     ' therefore, we just want to remove the item
@@ -653,6 +653,7 @@ Partial Class admin_passwords_bulkpermissions
                         If drPL("PasswordListID").ToString = drMember("PasswordListID").ToString Then
                             rlbi.ToolTip = drPL("Description") & Chr(13) & "(Tree Path = " & drPL("TreePath").ToString & ")"
                             rlbi.Attributes.Add("PasswordList", drPL("PasswordList").ToString)
+                            rlbi.Attributes.Add("SiteID", drPL("SiteID").ToString)
 
                             If drPL("ImageFileName").ToString = "" Then
                                 rlbi.ImageUrl = "~/images/bullet_key.png"
@@ -723,6 +724,7 @@ Partial Class admin_passwords_bulkpermissions
                     Dim rlbi As New Telerik.Web.UI.RadListBoxItem(TreePath, drPL("PasswordListID").ToString)
                     rlbi.ToolTip = drPL("Description") & Chr(13) & "(Tree Path = " & drPL("TreePath").ToString & ")"
                     rlbi.Attributes.Add("PasswordList", drPL("PasswordList").ToString)
+                    rlbi.Attributes.Add("SiteID", drPL("SiteID").ToString)
 
                     If drPL("ImageFileName").ToString = "" Then
                         rlbi.ImageUrl = "~/images/bullet_key.png"
@@ -825,6 +827,7 @@ Partial Class admin_passwords_bulkpermissions
                         If drPL("PasswordListID").ToString = drMember("PasswordListID").ToString Then
                             rlbi.ToolTip = drPL("Description") & Chr(13) & "(Tree Path = " & drPL("TreePath").ToString & ")"
                             rlbi.Attributes.Add("PasswordList", drPL("PasswordList").ToString)
+                            rlbi.Attributes.Add("SiteID", drPL("SiteID").ToString)
 
                             If drPL("ImageFileName").ToString = "" Then
                                 rlbi.ImageUrl = "~/images/bullet_key.png"
@@ -887,6 +890,7 @@ Partial Class admin_passwords_bulkpermissions
                     Dim rlbi As New Telerik.Web.UI.RadListBoxItem(TreePath, drPL("PasswordListID").ToString)
                     rlbi.ToolTip = drPL("Description") & Chr(13) & "(Tree Path = " & drPL("TreePath").ToString & ")"
                     rlbi.Attributes.Add("PasswordList", drPL("PasswordList").ToString)
+                    rlbi.Attributes.Add("SiteID", drPL("SiteID").ToString)
                     If drPL("ImageFileName").ToString = "" Then
                         rlbi.ImageUrl = "~/images/bullet_key.png"
                     Else
