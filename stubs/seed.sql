@@ -7,6 +7,7 @@ INSERT INTO UserAccounts (UserID, FirstName, Surname, EmailAddress, SiteID) VALU
     ('admin', 'Alice', 'Admin', 'alice@example.com', 0),
     ('bob', 'Bob', 'Brown', 'bob@example.com', 0),
     ('carol', 'Carol', 'Clark', 'carol@example.com', 0),
+    ('frank', 'Frank', 'Ford', 'frank@example.com', 0),
     ('dave', 'Dave', 'Dunn', 'dave@example.com', 1),
     ('erin', 'Erin', 'Evans', 'erin@example.com', 1);
 
@@ -27,7 +28,9 @@ INSERT INTO PasswordLists (PasswordListID, PasswordList, TreePath, Description, 
     (4, 'Firewalls', '\', 'Firewall consoles', 1, 0, 0),
     (5, 'Web Apps', '\Infrastructure', 'Web application accounts', 0, 1, 0),
     (6, 'Sydney Office', '\', 'Sydney office accounts', 0, 0, 1),
-    (7, 'Sydney Printers', '\', 'Sydney printer consoles', 0, 0, 1);
+    (7, 'Sydney Printers', '\', 'Sydney printer consoles', 0, 0, 1),
+    (8, 'Backups', '\Infrastructure', 'Backup consoles', 0, 0, 0),
+    (9, 'Wireless', '\Infrastructure', 'Wireless controllers', 0, 0, 0);
 
 INSERT INTO PasswordListsACL (PasswordListID, UserID, SecurityGroupID, Permissions, AccessNotes, MobileAccess) VALUES
     (1, 'admin', NULL, 'A', 'List owner', 1),
@@ -37,7 +40,10 @@ INSERT INTO PasswordListsACL (PasswordListID, UserID, SecurityGroupID, Permissio
     (7, 'admin', NULL, 'A', 'List owner', 1),
     (1, 'bob', NULL, 'V', 'Support rota', 0),
     (2, 'bob', NULL, 'M', 'DBA cover', 0),
+    (8, 'bob', NULL, 'A', 'Backup owner', 0),
     (3, 'carol', NULL, 'V', 'Network docs', 0),
+    (3, 'frank', NULL, 'V', 'Network docs', 0),
     (6, 'dave', NULL, 'V', 'Sydney office', 1),
+    (1, 'dave', NULL, 'V', 'Server checks', 1),
     (3, NULL, 1, 'A', 'Network team', 1),
     (1, NULL, 2, 'V', 'Helpdesk lookups', 0);

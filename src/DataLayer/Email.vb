@@ -1,3 +1,5 @@
+Imports System.Configuration
+Imports System.Net.Configuration
 Imports System.Net.Mail
 Imports System.Web.Hosting
 
@@ -10,7 +12,10 @@ Namespace Passwordstate
             SendToListAdministrators(PasswordListID, "Password reset recommended for Password List '" & PasswordList & "'", "Access to the Password List '" & PasswordList & "' has been removed for a user or security group. It is recommended that the passwords stored in this list are reset.")
         End Sub
 
-        ''' <summary>Mails the users who hold Administrator ("A") permissions on the list, through the SMTP settings in web.config.</summary>
+        ''' <summary>
+        ''' Mails the users who hold Administrator ("A") permissions on the list, through the SMTP settings in web.config. Its
+        ''' delivery method and pickup folder (which may be a "~/" path) are applied here, as Mono's SmtpClient reads neither.
+        ''' </summary>
         Friend Shared Sub SendToListAdministrators(ByVal PasswordListID As String, ByVal Subject As String, ByVal Body As String)
             Dim dtAdmins As DataTable = Database.Query("SELECT u.EmailAddress FROM PasswordListsACL a JOIN UserAccounts u ON u.UserID = a.UserID WHERE a.PasswordListID = @p0 AND a.Permissions = 'A' AND u.EmailAddress <> ''", PasswordListID)
             If dtAdmins.Rows.Count = 0 Then Exit Sub
@@ -21,6 +26,9 @@ Namespace Passwordstate
                 Next
                 myMessage.Subject = Subject
                 myMessage.Body = Body
+                Dim mySettings As SmtpSection = CType(ConfigurationManager.GetSection("system.net/mailSettings/smtp"), SmtpSection)
+                mySmtpClient.DeliveryMethod = mySettings.DeliveryMethod
+                If mySettings.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory Then mySmtpClient.PickupDirectoryLocation = HostingEnvironment.MapPath(mySettings.SpecifiedPickupDirectory.PickupDirectoryLocation)
                 mySmtpClient.Send(myMessage)
             End Using
         End Sub

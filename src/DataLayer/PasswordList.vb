@@ -23,10 +23,13 @@ Namespace Passwordstate
             Return Database.Query("SELECT a.PasswordListACLID, a.PasswordListID, a.Permissions, COALESCE(u.FirstName || ' ' || u.Surname || ' (' || u.UserID || ')', g.SecurityGroupName) AS MemberName FROM PasswordListsACL a LEFT JOIN UserAccounts u ON u.UserID = a.UserID LEFT JOIN SecurityGroups g ON g.SecurityGroupID = a.SecurityGroupID WHERE a.PasswordListID IN (" & Database.InList(0, PasswordListIDs.Length) & ")", PasswordListIDs)
         End Function
 
-        ''' <summary>Adds the ACL row of a user account or security group; True when it was written.</summary>
+        ''' <summary>
+        ''' Adds the ACL row of a user account or security group; True when it was written. The notes are trimmed: Mono
+        ''' indents the Reason for Access box, so browsers post its text with leading tabs.
+        ''' </summary>
         Public Shared Function GrantListAccess(ByVal MemberType As String, ByVal MemberID As String, ByVal PasswordListID As Integer, ByVal PasswordList As String, ByVal SecurityGroupName As String, ByVal Permissions As String, ByVal CopyFromPasswordID As String, ByVal AccessNotes As String, ByVal MobileAccess As String) As Boolean
             Dim MemberColumn As String = If(MemberType = "User Account", "UserID", "SecurityGroupID")
-            Return Database.Execute("INSERT INTO PasswordListsACL (PasswordListID, " & MemberColumn & ", Permissions, AccessNotes, MobileAccess) VALUES (@p0, @p1, @p2, @p3, @p4)", PasswordListID, MemberID, Permissions, AccessNotes, MobileAccess = "True") = 1
+            Return Database.Execute("INSERT INTO PasswordListsACL (PasswordListID, " & MemberColumn & ", Permissions, AccessNotes, MobileAccess) VALUES (@p0, @p1, @p2, @p3, @p4)", PasswordListID, MemberID, Permissions, AccessNotes.Trim(), MobileAccess = "True") = 1
         End Function
 
         Public Shared Sub RemoveListAccess(ByVal PasswordListACLID As Integer, ByVal MemberType As String, ByVal MemberID As String, ByVal PasswordListID As Integer, ByVal PasswordList As String, ByVal SecurityGroupName As String, ByVal Permissions As String)
