@@ -8,7 +8,6 @@ Imports System.Web.UI.WebControls
 Public Enum RadComboBoxFilter
     None
     Contains
-    StartsWith
 End Enum
 
 Public Class RadComboBoxItem

@@ -55,9 +55,6 @@ End Class
 
 Public Enum TabStripOrientation
     HorizontalTop
-    HorizontalBottom
-    VerticalLeft
-    VerticalRight
 End Enum
 
 Public Class RadTab

@@ -14,7 +14,6 @@ End Enum
 Public Enum RadListBoxSort
     None
     Ascending
-    Descending
 End Enum
 
 ''' <summary>A list box posted back as a plain select; items live in the control's view state.</summary>
@@ -73,10 +72,9 @@ Public Class RadListBox
         Next
     End Sub
 
-    ''' <summary>Stable sort by Text (case-insensitive, ordinal); descending only when Sort says so.</summary>
+    ''' <summary>Stable sort by Text (case-insensitive, ordinal).</summary>
     Public Sub SortItems()
         Dim sorted As List(Of RadListBoxItem) = _items.OrderBy(Function(i) i.Text, StringComparer.OrdinalIgnoreCase).ToList()
-        If Sort = RadListBoxSort.Descending Then sorted.Reverse()
         _items.Clear()
         For Each item As RadListBoxItem In sorted
             _items.Add(item)
@@ -333,12 +331,9 @@ End Class
 
 ''' <summary>The onchange script of the auto-posting selects.</summary>
 Friend Module SelectScript
-    ' The client function is called only when the page defines it, so a missing script cannot stop the postback.
+    ' Calls the client function first, when one is set, then posts back.
     Function OnChange(control As Control, clientFunction As String) As String
-        Dim script As String = ""
-        If Not String.IsNullOrEmpty(clientFunction) Then
-            script = "if (typeof " & clientFunction & " === 'function') " & clientFunction & "(this, event); "
-        End If
+        Dim script As String = If(String.IsNullOrEmpty(clientFunction), "", clientFunction & "(this, event); ")
         Return script & control.Page.ClientScript.GetPostBackEventReference(control, "")
     End Function
 End Module
