@@ -133,6 +133,7 @@ Public Class PageTests
         bob.PostBack("tbAvailableFilter", "tbAvailableFilter", "Sydney")
         Same({"\Sydney Office", "\Sydney Printers"}, bob.Texts("AvailablePasswordLists"))
         Same({"\Infrastructure\Network", "\Servers"}, bob.Texts("ViewPasswordsAccessListBox"))
+        Assert.Empty(bob.PostBack("tbAvailableFilter", "tbAvailableFilter", "Servers").Texts("AvailablePasswordLists"))
 
         bob.PostBack("rbtnClear")
         Same({"\Servers"}, bob.Texts("ViewPasswordsAccessListBox"))
