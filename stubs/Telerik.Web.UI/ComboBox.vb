@@ -102,11 +102,7 @@ Public Class RadComboBox
     End Function
 
     Protected Overrides Sub LoadViewState(savedState As Object)
-        Dim state As Triplet = TryCast(savedState, Triplet)
-        If state Is Nothing Then
-            MyBase.LoadViewState(savedState)
-            Return
-        End If
+        Dim state As Triplet = DirectCast(savedState, Triplet)
         MyBase.LoadViewState(state.First)
         _items.Clear()
         For Each itemState As Pair In DirectCast(state.Second, Object())

@@ -89,11 +89,7 @@ Public Class RadListBox
     End Function
 
     Protected Overrides Sub LoadViewState(savedState As Object)
-        Dim state As Pair = TryCast(savedState, Pair)
-        If state Is Nothing Then
-            MyBase.LoadViewState(savedState)
-            Return
-        End If
+        Dim state As Pair = DirectCast(savedState, Pair)
         MyBase.LoadViewState(state.First)
         _items.Clear()
         For Each itemState As Object In DirectCast(state.Second, Object())
