@@ -320,6 +320,7 @@ Partial Class admin_passwords_bulkpermissions
 
         Try
 
+            Passwordstate.Database.BeginTransaction()
 
             Dim CopyFromPasswordIDToApply As String = ""
             Dim CopyFromPasswordIDNameToApply As String = ""
@@ -342,8 +343,8 @@ Partial Class admin_passwords_bulkpermissions
 
 
                     ' Requires a member selected in SearchResultsListBox. With none selected,
-                    ' SelectedItem is Nothing and the exception goes to the Catch below. Calls
-                    ' already made in this save are not undone there.
+                    ' SelectedItem is Nothing and the exception goes to the Catch below, which
+                    ' undoes the calls already made in this save.
                     Select Case SearchResultsListBox.SelectedItem.Attributes("MemberType")
                         Case "User Account"
 
@@ -506,6 +507,7 @@ Partial Class admin_passwords_bulkpermissions
                 End If
             Next
 
+            Passwordstate.Database.CommitTransaction()
             myDataTable = Nothing
 
             ' default listbox to have no items selected
@@ -523,9 +525,10 @@ Partial Class admin_passwords_bulkpermissions
             Hidden_ListAdminAccessListBox.Items.Clear()
 
         Catch ex As Exception
-            ' Errors are written to Session and the debug log and are not rethrown. The page
-            ' returns normally, StatusLabel is left unchanged, and the boxes keep whatever they
-            ' held when the failure happened.
+            ' Every change of this save is undone, StatusLabel tells of the failure, and the error
+            ' is written to Session and the debug log. The boxes keep whatever they held.
+            Passwordstate.Database.RollbackTransaction()
+            StatusLabel.Text = "Status: Permissions not saved - " & ex.Message
             System.Web.HttpContext.Current.Session("ErrorCode") = ex.Message.ToString()
             System.Web.HttpContext.Current.Session("stacktrace") = ex.StackTrace.ToString()
             Passwordstate.Common.AddDebugInfoData("General Error", "Error Code = " & ex.Message.ToString() & ", StackTrace = " & ex.StackTrace.ToString(), "Error")

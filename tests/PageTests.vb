@@ -192,6 +192,20 @@ Public Class PageTests
         Call New Browser(Site, "admin").Open().PostBack("SaveButton")
         Assert.Equal(CInt(errors) + 1, CInt(Site.Sql("SELECT COUNT(*) FROM DebugInfo WHERE Category = 'General Error'")))
         Assert.Equal(acl, Site.Sql("SELECT COUNT(*) FROM PasswordListsACL"))
+
+        ' A grant that fails after a removal was written undoes the whole save, mails nothing and says so.
+        Dim carol As Browser = Select_("Carol Clark")
+        carol.PostBack("RevokeViewButton", ValuesOf(carol, "ViewPasswordsAccessListBox", "\Infrastructure\Network"))
+        carol.PostBack("GrantModifyButton", ValuesOf(carol, "AvailablePasswordLists", "\Infrastructure\Network"))
+        Const carolsAcl As String = "SELECT group_concat(PasswordListID || Permissions) FROM PasswordListsACL WHERE UserID = 'carol'"
+        acl = Site.Sql(carolsAcl)
+        mailsBefore = Site.Mails().Count
+        Site.Sql("CREATE TRIGGER FailGrant BEFORE INSERT ON PasswordListsACL BEGIN SELECT RAISE(ABORT, 'disk full'); END")
+        carol.PostBack("SaveButton")
+        Site.Sql("DROP TRIGGER FailGrant")
+        Assert.Equal(acl, Site.Sql(carolsAcl))
+        Assert.Equal(mailsBefore, Site.Mails().Count)
+        Assert.Contains("Status: Permissions not saved", carol.Html)
     End Sub
 
     <Fact>
