@@ -94,7 +94,6 @@ Partial Class admin_passwords_bulkpermissions
     Public Sub QueryUserAccounts(ByVal strSearchResultsListBox As String)
         ' An empty search box does nothing, and StatusLabel is not updated.
         If SearchTextBox.Text <> "" Then
-            Dim SQL As String = ""
             Dim Filter As String = ""
             Dim dt As New DataTable
 
@@ -155,7 +154,6 @@ Partial Class admin_passwords_bulkpermissions
 
     Public Sub QuerySecurityGroups()
         If SearchTextBox.Text <> "" Then
-            Dim SQL As String = ""
             Dim Filter As String = ""
             Dim dt As New DataTable
 
@@ -323,7 +321,6 @@ Partial Class admin_passwords_bulkpermissions
             Passwordstate.Database.BeginTransaction()
 
             Dim CopyFromPasswordIDToApply As String = ""
-            Dim CopyFromPasswordIDNameToApply As String = ""
 
             Dim myDataTable As New DataTable
 
@@ -617,8 +614,6 @@ Partial Class admin_passwords_bulkpermissions
             Hidden_ListAdminAccessListBox.Items.Clear()
         End If
 
-        Dim AdminAccessGuide As String = ""
-        Dim AccessGuide As String = ""
         Dim dtPL As New DataTable
         Dim dtMember As New DataTable
 
@@ -800,8 +795,6 @@ Partial Class admin_passwords_bulkpermissions
             Hidden_ListAdminAccessListBox.Items.Clear()
         End If
 
-        Dim AdminAccessGuide As String = ""
-        Dim AccessGuide As String = ""
         Dim dtPL As New DataTable
         Dim dtMember As New DataTable
 
