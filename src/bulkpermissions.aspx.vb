@@ -649,7 +649,7 @@ Partial Class admin_passwords_bulkpermissions
                         Dim rlbi_view As New Telerik.Web.UI.RadListBoxItem(TreePath, drPL("PasswordListID").ToString)
 
                         If drPL("PasswordListID").ToString = drMember("PasswordListID").ToString Then
-                            rlbi.ToolTip = drPL("Description") & Chr(13) & "(Tree Path = " & drPL("TreePath").ToString & ")"
+                            rlbi.ToolTip = drPL("Description") & vbCr & "(Tree Path = " & drPL("TreePath").ToString & ")"
                             rlbi.Attributes.Add("PasswordList", drPL("PasswordList").ToString)
                             rlbi.Attributes.Add("SiteID", drPL("SiteID").ToString)
 
@@ -720,7 +720,7 @@ Partial Class admin_passwords_bulkpermissions
                         TreePath = drPL("TreePath").ToString + "\" + drPL("PasswordList").ToString
                     End If
                     Dim rlbi As New Telerik.Web.UI.RadListBoxItem(TreePath, drPL("PasswordListID").ToString)
-                    rlbi.ToolTip = drPL("Description") & Chr(13) & "(Tree Path = " & drPL("TreePath").ToString & ")"
+                    rlbi.ToolTip = drPL("Description") & vbCr & "(Tree Path = " & drPL("TreePath").ToString & ")"
                     rlbi.Attributes.Add("PasswordList", drPL("PasswordList").ToString)
                     rlbi.Attributes.Add("SiteID", drPL("SiteID").ToString)
 
@@ -821,7 +821,7 @@ Partial Class admin_passwords_bulkpermissions
                         Dim rlbi_view As New Telerik.Web.UI.RadListBoxItem(TreePath, drPL("PasswordListID").ToString)
 
                         If drPL("PasswordListID").ToString = drMember("PasswordListID").ToString Then
-                            rlbi.ToolTip = drPL("Description") & Chr(13) & "(Tree Path = " & drPL("TreePath").ToString & ")"
+                            rlbi.ToolTip = drPL("Description") & vbCr & "(Tree Path = " & drPL("TreePath").ToString & ")"
                             rlbi.Attributes.Add("PasswordList", drPL("PasswordList").ToString)
                             rlbi.Attributes.Add("SiteID", drPL("SiteID").ToString)
 
@@ -884,7 +884,7 @@ Partial Class admin_passwords_bulkpermissions
                         TreePath = drPL("TreePath").ToString + "\" + drPL("PasswordList").ToString
                     End If
                     Dim rlbi As New Telerik.Web.UI.RadListBoxItem(TreePath, drPL("PasswordListID").ToString)
-                    rlbi.ToolTip = drPL("Description") & Chr(13) & "(Tree Path = " & drPL("TreePath").ToString & ")"
+                    rlbi.ToolTip = drPL("Description") & vbCr & "(Tree Path = " & drPL("TreePath").ToString & ")"
                     rlbi.Attributes.Add("PasswordList", drPL("PasswordList").ToString)
                     rlbi.Attributes.Add("SiteID", drPL("SiteID").ToString)
                     If drPL("ImageFileName").ToString = "" Then
