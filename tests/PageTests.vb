@@ -20,7 +20,7 @@ Public Class PageTests
     End Sub
 
     ''' <summary>Signs in, opens the page, searches users (or groups) at a site and selects one of the results.</summary>
-    Private Function Select_(ByVal member As String, Optional ByVal searchFor As String = "User", Optional ByVal siteID As String = "0") As Browser
+    Private Function SelectMember(ByVal member As String, Optional ByVal searchFor As String = "User", Optional ByVal siteID As String = "0") As Browser
         Dim admin As Browser = New Browser(Site, "admin").Open()
         If siteID <> "0" Then admin.PostBack("Sites", "Sites", siteID)
         If searchFor <> "User" Then admin.PostBack("SearchForRadioButton", "SearchForRadioButton", searchFor)
@@ -83,7 +83,7 @@ Public Class PageTests
 
     <Fact>
     Public Sub SwitchSearchFor_EmptiesTheBoxesAndTogglesTheMembersButton()
-        Dim admin As Browser = Select_("Bob Brown")
+        Dim admin As Browser = SelectMember("Bob Brown")
         Assert.Contains("aspNetDisabled", admin.Tag("ViewDetailsButton"))
         admin.PostBack("SearchForRadioButton", "SearchForRadioButton", "Security Group")
         For Each box As String In {"SearchResultsListBox", "AvailablePasswordLists", "ViewPasswordsAccessListBox", "ModifyPasswordsAccessListBox", "ListAdminAccessListBox"}
@@ -95,7 +95,7 @@ Public Class PageTests
 
     <Fact>
     Public Sub ChangeSite_EmptiesResultsAndAllowsOnlyViewAtRemoteSites()
-        Dim admin As Browser = Select_("Bob Brown").PostBack("Sites", "Sites", "1")
+        Dim admin As Browser = SelectMember("Bob Brown").PostBack("Sites", "Sites", "1")
         Assert.Empty(admin.Texts("SearchResultsListBox"))
         Assert.Empty(admin.Texts("AvailablePasswordLists"))
         For Each button As String In {"GrantModifyButton", "RevokeModifyButton", "GrantListAdminButton", "RevokeListAdminButton"}
@@ -110,25 +110,25 @@ Public Class PageTests
 
     <Fact>
     Public Sub SelectMember_SortsTheListsIntoTheirBoxes()
-        Dim bob As Browser = Select_("Bob Brown")
+        Dim bob As Browser = SelectMember("Bob Brown")
         Same({"\Servers"}, bob.Texts("ViewPasswordsAccessListBox"))
         Same({"\Infrastructure\Databases"}, bob.Texts("ModifyPasswordsAccessListBox"))
         Same({"\Infrastructure\Backups"}, bob.Texts("ListAdminAccessListBox"))
         Same({"\Firewalls", "\Infrastructure\Network", "\Infrastructure\Web Apps", "\Infrastructure\Wireless", "\Sydney Office", "\Sydney Printers"}, bob.Texts("AvailablePasswordLists"))
         Same({"\Firewalls", "\Infrastructure\Web Apps"}, bob.Options("AvailablePasswordLists").Where(Function(o) o.Disabled).Select(Function(o) o.Text))
 
-        Dim helpdesk As Browser = Select_("Helpdesk", "Security Group")
+        Dim helpdesk As Browser = SelectMember("Helpdesk", "Security Group")
         Same({"\Servers"}, helpdesk.Texts("ViewPasswordsAccessListBox"))
         Assert.DoesNotContain("\Servers", helpdesk.Texts("AvailablePasswordLists"))
 
-        Dim dave As Browser = Select_("Dave Dunn", siteID:="1")
+        Dim dave As Browser = SelectMember("Dave Dunn", siteID:="1")
         Same({"\Servers", "\Sydney Office"}, dave.Texts("ViewPasswordsAccessListBox"))
         Same({"\Sydney Printers"}, dave.Texts("AvailablePasswordLists"))
     End Sub
 
     <Fact>
     Public Sub FilterAvailableLists_NarrowsAvailableAloneAndClearReloads()
-        Dim bob As Browser = Select_("Bob Brown")
+        Dim bob As Browser = SelectMember("Bob Brown")
         bob.PostBack("GrantViewButton", ValuesOf(bob, "AvailablePasswordLists", "\Infrastructure\Network"))
         bob.PostBack("tbAvailableFilter", "tbAvailableFilter", "Sydney")
         Same({"\Sydney Office", "\Sydney Printers"}, bob.Texts("AvailablePasswordLists"))
@@ -143,7 +143,7 @@ Public Class PageTests
 
     <Fact>
     Public Sub Grant_MovesTheSelectedListsIntoEachBox()
-        Dim carol As Browser = Select_("Carol Clark")
+        Dim carol As Browser = SelectMember("Carol Clark")
         carol.PostBack("GrantViewButton", ValuesOf(carol, "AvailablePasswordLists", "\Servers", "\Sydney Office"))
         carol.PostBack("GrantModifyButton", ValuesOf(carol, "AvailablePasswordLists", "\Infrastructure\Databases", "\Sydney Printers"))
         carol.PostBack("GrantListAdminButton", ValuesOf(carol, "AvailablePasswordLists", "\Infrastructure\Backups", "\Infrastructure\Wireless"))
@@ -155,7 +155,7 @@ Public Class PageTests
 
     <Fact>
     Public Sub Revoke_TakesTheSelectedListsOutOfEachBox()
-        Dim bob As Browser = Select_("Bob Brown")
+        Dim bob As Browser = SelectMember("Bob Brown")
         bob.PostBack("RevokeViewButton", ValuesOf(bob, "ViewPasswordsAccessListBox", "\Servers"))
         bob.PostBack("RevokeModifyButton", ValuesOf(bob, "ModifyPasswordsAccessListBox", "\Infrastructure\Databases"))
         bob.PostBack("RevokeListAdminButton", ValuesOf(bob, "ListAdminAccessListBox", "\Infrastructure\Backups"))
@@ -169,7 +169,7 @@ Public Class PageTests
     <Fact>
     Public Sub Save_WritesGrantsAndRemovalsAndMailsTheListAdministrators()
         Site.Sql("UPDATE SystemSettings SET DeltaPermissionsReport = 1")
-        Dim admin As Browser = Select_("Frank Ford")
+        Dim admin As Browser = SelectMember("Frank Ford")
         Site.Sql("UPDATE SystemSettings SET DeltaPermissionsReport = 0")
         Dim mailsBefore As Integer = Site.Mails().Count
         admin.PostBack("RevokeViewButton", ValuesOf(admin, "ViewPasswordsAccessListBox", "\Infrastructure\Network"))
@@ -194,7 +194,7 @@ Public Class PageTests
         Assert.Equal(acl, Site.Sql("SELECT COUNT(*) FROM PasswordListsACL"))
 
         ' A grant that fails after a removal was written undoes the whole save, mails nothing and says so.
-        Dim carol As Browser = Select_("Carol Clark")
+        Dim carol As Browser = SelectMember("Carol Clark")
         carol.PostBack("RevokeViewButton", ValuesOf(carol, "ViewPasswordsAccessListBox", "\Infrastructure\Network"))
         carol.PostBack("GrantModifyButton", ValuesOf(carol, "AvailablePasswordLists", "\Infrastructure\Network"))
         Const carolsAcl As String = "SELECT group_concat(PasswordListID || Permissions) FROM PasswordListsACL WHERE UserID = 'carol'"
@@ -231,14 +231,14 @@ Public Class PageTests
     Public Sub SaveWithoutMoves_WritesNothing()
         Dim acl As String = Site.Sql("SELECT group_concat(PasswordListACLID) FROM PasswordListsACL WHERE UserID = 'bob'")
         Dim mails As Integer = Site.Mails().Count
-        Select_("Bob Brown").PostBack("SaveButton")
+        SelectMember("Bob Brown").PostBack("SaveButton")
         Assert.Equal(acl, Site.Sql("SELECT group_concat(PasswordListACLID) FROM PasswordListsACL WHERE UserID = 'bob'"))
         Assert.Equal(mails, Site.Mails().Count)
     End Sub
 
     <Fact>
     Public Sub RevokeView_ReturnsOnlyListsOfTheSelectedSiteToAvailable()
-        Dim dave As Browser = Select_("Dave Dunn", siteID:="1")
+        Dim dave As Browser = SelectMember("Dave Dunn", siteID:="1")
         dave.PostBack("RevokeViewButton", ValuesOf(dave, "ViewPasswordsAccessListBox", "\Servers", "\Sydney Office"))
         Assert.Empty(dave.Texts("ViewPasswordsAccessListBox"))
         Same({"\Sydney Office", "\Sydney Printers"}, dave.Texts("AvailablePasswordLists"))
